@@ -1,0 +1,53 @@
+Imports System.Reflection
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs a test on a Windows Forms thread and answers every message box that opens there,
+''' recording its text, so that the product's modal dialogs don't block the test.
+''' </summary>
+Friend Module Dialogs
+    Public ReadOnly Shown As New List(Of String)
+
+    Public Sub OnFormsThread(body As Action, Optional answer As DialogResult = DialogResult.Yes)
+        Dim failure As Exception = Nothing
+        Dim worker As New Thread(
+            Sub()
+                SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+                Using answering As New Windows.Forms.Timer With {.Interval = 50}
+                    AddHandler answering.Tick, Sub() AnswerOpenBoxes(answer)
+                    answering.Start()
+                    Try
+                        body()
+                    Catch ex As Exception
+                        failure = ex
+                    End Try
+                End Using
+            End Sub)
+        Shown.Clear()
+        worker.SetApartmentState(ApartmentState.STA)
+        worker.Start()
+        worker.Join()
+        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+    End Sub
+
+    ''' <summary>Lets the thread's messages run until done is true or the seconds pass.</summary>
+    Public Sub PumpUntil(done As Func(Of Boolean), seconds As Integer)
+        Dim deadline = Date.Now.AddSeconds(seconds)
+        Do Until done() OrElse Date.Now > deadline
+            Application.DoEvents()
+            Thread.Sleep(20)
+        Loop
+    End Sub
+
+    Private Sub AnswerOpenBoxes(answer As DialogResult)
+        For Each box In Application.OpenForms.Cast(Of Form)().ToArray()
+            If box.GetType().Name <> "MessageBoxForm" Then Continue For
+            Dim textField = box.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+            Shown.Add(CStr(textField.GetValue(box)))
+            Dim buttons = CType(box.GetType().GetField("msgbox_buttons", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(box), MessageBoxButtons)
+            box.DialogResult = If(buttons = MessageBoxButtons.YesNo, answer, DialogResult.OK)
+        Next
+    End Sub
+End Module
