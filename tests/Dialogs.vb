@@ -4,31 +4,46 @@ Imports System.Threading
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Runs a test on a Windows Forms thread and answers every message box that opens there,
-''' recording its text, so that the product's modal dialogs don't block the test.
+''' Runs tests on one Windows Forms thread and answers every message box that opens there,
+''' recording its text, so that the product's modal dialogs don't block the tests. Mono posts
+''' every asynchronous completion to the thread that first made a WindowsFormsSynchronizationContext,
+''' so all the tests share that thread.
 ''' </summary>
 Friend Module Dialogs
     Public ReadOnly Shown As New List(Of String)
+    Private ReadOnly work As New Concurrent.BlockingCollection(Of Action)
+    Private formsThread As Thread
 
     Public Sub OnFormsThread(body As Action, Optional answer As DialogResult = DialogResult.Yes)
+        If formsThread Is Nothing Then
+            formsThread = New Thread(
+                Sub()
+                    SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+                    For Each item In work.GetConsumingEnumerable()
+                        item()
+                    Next
+                End Sub) With {.IsBackground = True}
+            formsThread.SetApartmentState(ApartmentState.STA)
+            formsThread.Start()
+        End If
         Dim failure As Exception = Nothing
-        Dim worker As New Thread(
-            Sub()
-                SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
-                Using answering As New Windows.Forms.Timer With {.Interval = 50}
-                    AddHandler answering.Tick, Sub() AnswerOpenBoxes(answer)
-                    answering.Start()
-                    Try
-                        body()
-                    Catch ex As Exception
-                        failure = ex
-                    End Try
-                End Using
-            End Sub)
-        Shown.Clear()
-        worker.SetApartmentState(ApartmentState.STA)
-        worker.Start()
-        worker.Join()
+        Using finished As New ManualResetEventSlim()
+            Shown.Clear()
+            work.Add(
+                Sub()
+                    Using answering As New Windows.Forms.Timer With {.Interval = 50}
+                        AddHandler answering.Tick, Sub() AnswerOpenBoxes(answer)
+                        answering.Start()
+                        Try
+                            body()
+                        Catch ex As Exception
+                            failure = ex
+                        End Try
+                    End Using
+                    finished.Set()
+                End Sub)
+            finished.Wait()
+        End Using
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
