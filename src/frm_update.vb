@@ -177,7 +177,7 @@ Public Class frm_update
             If Not shouldAskFirst Then
                 ShallIDownloadTheLatestBinaries = True
             Else
-                Dim answer = MsgBox(ü_kt("Neue Version verfügbar") & ", " & ü_kt("Update herunterladen?") & "?", MsgBoxStyle.YesNo + MsgBoxStyle.Question)
+                Dim answer = MsgBox(ü_kt("Neue Version verfügbar") & ", " & ü_kt("Update herunterladen?"), MsgBoxStyle.YesNo + MsgBoxStyle.Question)
                 Select Case answer
                     Case MsgBoxResult.Yes
                         ShallIDownloadTheLatestBinaries = True

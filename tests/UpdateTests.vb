@@ -22,7 +22,7 @@ Public Class UpdateTests
             End Sub)
         Assert.True(File.Exists(unpacked))
         Assert.False(File.Exists("_bin.zip"))
-        Assert.Equal(ü_kt("Update erfolgreich abgeschlossen"), Shown.Last())
+        Assert.Equal({ü_kt("Neue Version verfügbar") & ", " & ü_kt("Update herunterladen?"), ü_kt("Update erfolgreich abgeschlossen")}, Shown)
     End Sub
 
     <Fact>
