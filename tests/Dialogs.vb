@@ -4,8 +4,8 @@ Imports System.Threading
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Runs tests on one Windows Forms thread and answers every message box that opens there,
-''' recording its text, so that the product's modal dialogs don't block the tests. Mono posts
+''' Runs tests on one Windows Forms thread and answers every message box that opens there (Yes to
+''' a question), recording its text, so that the product's modal dialogs don't block the tests. Mono posts
 ''' every asynchronous completion to the thread that first made a WindowsFormsSynchronizationContext,
 ''' so all the tests share that thread.
 ''' </summary>
@@ -14,7 +14,7 @@ Friend Module Dialogs
     Private ReadOnly work As New Concurrent.BlockingCollection(Of Action)
     Private formsThread As Thread
 
-    Public Sub OnFormsThread(body As Action, Optional answer As DialogResult = DialogResult.Yes)
+    Public Sub OnFormsThread(body As Action)
         If formsThread Is Nothing Then
             formsThread = New Thread(
                 Sub()
@@ -32,7 +32,7 @@ Friend Module Dialogs
             work.Add(
                 Sub()
                     Using answering As New Windows.Forms.Timer With {.Interval = 50}
-                        AddHandler answering.Tick, Sub() AnswerOpenBoxes(answer)
+                        AddHandler answering.Tick, AddressOf AnswerOpenBoxes
                         answering.Start()
                         Try
                             body()
@@ -56,13 +56,13 @@ Friend Module Dialogs
         Loop
     End Sub
 
-    Private Sub AnswerOpenBoxes(answer As DialogResult)
+    Private Sub AnswerOpenBoxes(sender As Object, e As EventArgs)
         For Each box In Application.OpenForms.Cast(Of Form)().ToArray()
             If box.GetType().Name <> "MessageBoxForm" Then Continue For
             Dim textField = box.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
             Shown.Add(CStr(textField.GetValue(box)))
             Dim buttons = CType(box.GetType().GetField("msgbox_buttons", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(box), MessageBoxButtons)
-            box.DialogResult = If(buttons = MessageBoxButtons.YesNo, answer, DialogResult.OK)
+            box.DialogResult = If(buttons = MessageBoxButtons.YesNo, DialogResult.Yes, DialogResult.OK)
         Next
     End Sub
 End Module
