@@ -290,7 +290,7 @@ Public Class frm_update
     End Function
 
     Private Sub downloader_completed(ByVal eventSender As Object, ByVal eventArgs As AsyncCompletedEventArgs) Handles downloader.DownloadFileCompleted
-        If success Then
+        If success And eventArgs.Error Is Nothing And Not eventArgs.Cancelled Then
             If File.Exists("_" & zipFilePath) Then
                 If Ionic.Zip.ZipFile.IsZipFile("_" & zipFilePath) Then
                     Dim zip1 As Ionic.Zip.ZipFile = New Ionic.Zip.ZipFile("_" & zipFilePath)

@@ -26,6 +26,26 @@ Public Class UpdateTests
     End Sub
 
     <Fact>
+    Public Sub AFailedDownloadEnablesUpdateNowAgainAndSaysSo()
+        File.WriteAllText("version.txt", "9.2.05")
+        Directory.CreateDirectory("_bin.zip")
+        Try
+            OnFormsThread(
+                Sub()
+                    Using form As New AquaDesUpdater.frm_update()
+                        form.Show()
+                        form.btn_update.PerformClick()
+                        PumpUntil(Function() form.btn_update.Enabled, 30)
+                        Assert.True(form.btn_update.Enabled)
+                    End Using
+                End Sub)
+        Finally
+            Directory.Delete("_bin.zip")
+        End Try
+        Assert.Equal({ü_kt("Neue Version verfügbar") & ", " & ü_kt("Update herunterladen?"), ü_kt("Update nicht abgeschlossen")}, Shown)
+    End Sub
+
+    <Fact>
     Public Sub OnlyANewerBuildOfTheSameMajorVersionIsTaken()
         File.WriteAllText("version.txt", "9.2.05")
         OnFormsThread(
