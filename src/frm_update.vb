@@ -293,9 +293,16 @@ Public Class frm_update
         If success And eventArgs.Error Is Nothing And Not eventArgs.Cancelled Then
             If File.Exists("_" & zipFilePath) Then
                 If Ionic.Zip.ZipFile.IsZipFile("_" & zipFilePath) Then
-                    Dim zip1 As Ionic.Zip.ZipFile = New Ionic.Zip.ZipFile("_" & zipFilePath)
-                    zip1.ExtractAll(Application.StartupPath, Ionic.Zip.ExtractExistingFileAction.OverwriteSilently)
-                    zip1.Dispose()
+                    Try
+                        Using zip1 As Ionic.Zip.ZipFile = New Ionic.Zip.ZipFile("_" & zipFilePath)
+                            zip1.ExtractAll(Application.StartupPath, Ionic.Zip.ExtractExistingFileAction.OverwriteSilently)
+                        End Using
+                    Catch ex As Exception
+                        delFile("_" & zipFilePath)
+                        btn_update.Enabled = True
+                        MessageBox.Show(ex.Message)
+                        Exit Sub
+                    End Try
                     delFile("_" & zipFilePath)
                     MessageBox.Show(ü_kt("Update erfolgreich abgeschlossen"))
 
