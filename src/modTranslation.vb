@@ -44,7 +44,7 @@ Module modTranslation
         Dim sprachfile As String = ""
         Dim zeile As String = ""
         On Error GoTo fehler
-        If My.Application.Info.DirectoryPath & "\lang\englisch.txt" <> "" Then
+        If File.Exists(My.Application.Info.DirectoryPath & "\lang\englisch.txt") Then
             i = 0
             ' English is loaded first, so any line that the chosen language leaves empty or lacks
             ' keeps its English text.
