@@ -27,7 +27,7 @@ Public Class frm_update
     Private isNetworkVersion As Boolean = False
     Private Const networkVersionStringKey As String = "net"
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btn_update.Click
+    Private Sub btn_update_Click(sender As Object, e As EventArgs) Handles btn_update.Click
         Try
             btn_update.Enabled = False
             If Not DownloadLatestUpdate() Then
@@ -42,7 +42,7 @@ Public Class frm_update
         End Try
     End Sub
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frm_update_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         languagesManage()
         Dim textReplacement As String = "Aqua Designer " & ADVersion
         If isNetworkVersion Then textReplacement &= " NET " Else textReplacement &= " "
