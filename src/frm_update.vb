@@ -72,7 +72,7 @@ Public Class frm_update
             End If
 
             Dim versionNumberTmp As Integer = 0
-            Dim localContent As String = tmpVersion.ToString.Replace(".", "")
+            Dim localContent As String = tmpVersion.Replace(".", "")
             If Integer.TryParse(localContent, versionNumberTmp) Then
                 versionNumberTmp = Math.Floor(Integer.Parse(localContent) / 100)
                 ADVersion = versionNumberTmp.ToString
@@ -117,7 +117,6 @@ Public Class frm_update
     End Sub
 
     Public Function GetLatestVersion() As String
-        Dim request As Uri = New Uri(latestVersionUrl)
         Dim webClient As WebClient = New WebClient()
         Dim returnContent As String = String.Empty
 
@@ -199,7 +198,7 @@ Public Class frm_update
             success = False
 
             For Each pp In Process.GetProcesses
-                If EXEFilePath.Contains(pp.ProcessName.ToString) Then
+                If EXEFilePath.Contains(pp.ProcessName) Then
                     MessageBox.Show(ü_kt("Aqua Designer sollte vor dem Update geschlossen werden"), ü_kt("Fehler"))
                     Return False
                 End If
