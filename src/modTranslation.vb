@@ -22,12 +22,12 @@ Module modTranslation
         sprachdatei_öffnen()
     End Sub
 
-    Private Function lesen_Aquades_ini(ByVal language_ As String) As String
+    Private Function lesen_Aquades_ini(ByVal key_ As String) As String
         Dim quell_File_Name As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData) & "\IxvoFen\Aqua Designer 9.2\" & AD_ini_File_Name
         Dim language As String = "deutsch"
         If File.Exists(quell_File_Name) Then
             For Each line In File.ReadLines(quell_File_Name)
-                If line.Contains(language_ & "=") Then
+                If line.Contains(key_ & "=") Then
                     ' Takes the text after the last "=". The first line containing the key
                     ' anywhere wins, and "deutsch" is kept when the file or key is missing.
                     language = line.Substring(line.LastIndexOf("=") + 1)
